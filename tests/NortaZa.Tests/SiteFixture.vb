@@ -32,6 +32,16 @@ Public Class SiteFixture
         Return response.Content.ReadAsStringAsync().Result
     End Function
 
+    ' Leaves only the given ads in the stand-in's folder, as 1.xml, 2.xml, ...
+    Public Sub WriteAds(ParamArray adXml As String())
+        For Each sFile As String In Directory.GetFiles(Ads)
+            File.Delete(sFile)
+        Next
+        For i As Integer = 0 To adXml.Length - 1
+            File.WriteAllText(Path.Combine(Ads, (i + 1) & ".xml"), adXml(i))
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         site.Kill(True)
         site.WaitForExit()
