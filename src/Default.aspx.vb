@@ -164,6 +164,7 @@ Public Class _Default
             '<package><MEAL_DESCRIPTION>
             sMEAL_DESCRIPTION = ""
             '<package><DATE_DEP>
+            dtFilter = Nothing
             '<package><DURATION>
             sDURATION = ""
             '<package><STAR>
@@ -269,7 +270,7 @@ Public Class _Default
                 oDR(0) = sGATEWAY & " to " & sDESTINATION_NAME
             End If
             oDR(1) = "http://vco.sax.softvoyage.com/cgi-bin/resultsadv.cgi?code_ag=AGENCY_CODE&amp;alias=" & svCode & "&amp;id=" & sPackageCode
-            oDR(2) = dtFilter.ToString("MMM d")
+            If dtFilter = Nothing Then oDR(2) = "" Else oDR(2) = dtFilter.ToString("MMM d")
             oDR(3) = sADULT_PRICE
             oDR(4) = sADULT_TAX
 

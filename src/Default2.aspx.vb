@@ -8,7 +8,7 @@ Public Class WebForm1
         sURL = "http://whatismyipaddress.com/"
         wc = New WebClient()
         sResult = wc.DownloadString(sURL)
-        form1.InnerHtml = sResult
+        form1.InnerHtml = Server.HtmlEncode(sResult)
     End Sub
 
 End Class

@@ -8,8 +8,10 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub IpPageShowsTheCallersAddressInsideTheForm()
-        Assert.Matches("(?s)<form [^>]*>.*127\.0\.0\.1.*</form>", site.GetPage("Default2.aspx"))
+    Public Sub IpPageShowsTheCallersAddressInsideTheFormAsText()
+        Dim page As String = site.GetPage("Default2.aspx")
+        Assert.Matches("(?s)<form [^>]*>.*127\.0\.0\.1.*</form>", page)
+        Assert.Contains("&lt;p&gt;Your IP address is 127.0.0.1&lt;/p&gt;", page)
     End Sub
 
     <Fact>
