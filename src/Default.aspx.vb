@@ -2,7 +2,7 @@ Imports System.Xml
 Imports System.Net
 Public Class _Default
     Inherits System.Web.UI.Page
-    Public Const svCode = "AGENCY_ALIAS"
+    Public Const svAlias = "AGENCY_ALIAS"
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim sURL, sResult As String
         Dim dtvAds As DataView
@@ -88,7 +88,7 @@ Public Class _Default
         '<package><MEAL_DESCRIPTION>
         Dim sMEAL_DESCRIPTION As String = ""
         '<package><DATE_DEP>
-        Dim dtFilter As DateTime
+        Dim dtDeparture As DateTime
         '<ITINERARY><DATE_ARR>
         Dim dtArrival As DateTime
         '<package><DURATION>
@@ -109,11 +109,11 @@ Public Class _Default
         '1. load the XML file
         htAirports = LoadAirportsXML()
         '    2. loop through each ads
-        For Each strTemp As String In strAdlist.Split(",")
+        For Each strAdId As String In strAdlist.Split(",")
             '      a. generate link for current ad and load into xml object
             Dim xmlDOM As New XmlDocument()
             xmlDOM.XmlResolver = Nothing
-            xmlDOM.LoadXml(oWC.DownloadString(sURL & strTemp))
+            xmlDOM.LoadXml(oWC.DownloadString(sURL & strAdId))
             Dim xmlDOMnodes As XmlNodeList = xmlDOM.DocumentElement.ChildNodes
 
             '      b. set variable to parent node default value, in this case a string, for that level. e.g.:
@@ -164,7 +164,7 @@ Public Class _Default
             '<package><MEAL_DESCRIPTION>
             sMEAL_DESCRIPTION = ""
             '<package><DATE_DEP>
-            dtFilter = Nothing
+            dtDeparture = Nothing
             '<package><DURATION>
             sDURATION = ""
             '<package><STAR>
@@ -200,7 +200,7 @@ Public Class _Default
             '      c. load the identifier value (i.e. xmlFile.Name.ToString) and store in ad ID (to be used for link
             '         to ads details page).  Note: this value is the same for the ad id as it is for the entire spec
 
-            sPackageCode = strTemp
+            sPackageCode = strAdId
 
             '      d. start for loop
             For Each oxmlNode As XmlNode In xmlDOMnodes
@@ -234,7 +234,7 @@ Public Class _Default
                                 Case "ROOM_DESCRIPTION" : sROOM_DESCRIPTION = oxmlSubNode.InnerText
                                 Case "OCCUPANCY_DESC" : sOCCUPANCY_DESC = oxmlSubNode.InnerText
                                 Case "MEAL_DESCRIPTION" : sMEAL_DESCRIPTION = oxmlSubNode.InnerText
-                                Case "DATE_DEP" : dtFilter = New DateTime(CInt(Left$(oxmlSubNode.InnerText, 4)), CInt(Mid$(oxmlSubNode.InnerText, 5, 2)), CInt(Right$(oxmlSubNode.InnerText, 2)), 0, 0, 0, 123)
+                                Case "DATE_DEP" : dtDeparture = New DateTime(CInt(Left$(oxmlSubNode.InnerText, 4)), CInt(Mid$(oxmlSubNode.InnerText, 5, 2)), CInt(Right$(oxmlSubNode.InnerText, 2)), 0, 0, 0, 123)
                                 Case "DURATION" : sDURATION = oxmlSubNode.InnerText
                                 Case "STAR" : sSTAR = oxmlSubNode.InnerText
                             End Select
@@ -250,7 +250,7 @@ Public Class _Default
                                         Case "AIRLINE_NAME" : sAirlineName = oxmlSubSubNode.InnerText
                                         Case "FLIGHT_NO" : sFlightNo = oxmlSubSubNode.InnerText
                                         Case "AIRPORT_DEP" : If Trim(htAirports(UCase(oxmlSubSubNode.InnerText))) <> "" Then sAirportDep = htAirports(UCase(oxmlSubSubNode.InnerText)) Else sAirportDep = oxmlSubSubNode.InnerText
-                                        Case "DATE_DEP" : dtFilter = New DateTime(CInt(Left$(oxmlSubSubNode.InnerText, 4)), CInt(Mid$(oxmlSubSubNode.InnerText, 5, 2)), CInt(Right$(oxmlSubSubNode.InnerText, 2)), 0, 0, 0, 123)
+                                        Case "DATE_DEP" : dtDeparture = New DateTime(CInt(Left$(oxmlSubSubNode.InnerText, 4)), CInt(Mid$(oxmlSubSubNode.InnerText, 5, 2)), CInt(Right$(oxmlSubSubNode.InnerText, 2)), 0, 0, 0, 123)
                                         Case "TIME_DEP" : sTimeDep = oxmlSubSubNode.InnerText
                                         Case "AIRPORT_ARR" : If Trim(htAirports(UCase(oxmlSubSubNode.InnerText))) <> "" Then sAirportArr = htAirports(UCase(oxmlSubSubNode.InnerText)) Else sAirportArr = oxmlSubSubNode.InnerText
                                         Case "DATE_ARR" : dtArrival = New DateTime(CInt(Left$(oxmlSubSubNode.InnerText, 4)), CInt(Mid$(oxmlSubSubNode.InnerText, 5, 2)), CInt(Right$(oxmlSubSubNode.InnerText, 2)), 0, 0, 0, 123)
@@ -269,8 +269,8 @@ Public Class _Default
             Else
                 oDR(0) = sGATEWAY & " to " & sDESTINATION_NAME
             End If
-            oDR(1) = "http://vco.sax.softvoyage.com/cgi-bin/resultsadv.cgi?code_ag=AGENCY_CODE&amp;alias=" & svCode & "&amp;id=" & sPackageCode
-            If dtFilter = Nothing Then oDR(2) = "" Else oDR(2) = dtFilter.ToString("MMM d")
+            oDR(1) = "http://vco.sax.softvoyage.com/cgi-bin/resultsadv.cgi?code_ag=AGENCY_CODE&amp;alias=" & svAlias & "&amp;id=" & sPackageCode
+            If dtDeparture = Nothing Then oDR(2) = "" Else oDR(2) = dtDeparture.ToString("MMM d")
             oDR(3) = sADULT_PRICE
             oDR(4) = sADULT_TAX
 
