@@ -28,14 +28,11 @@ Public Class _Default
         Dim iCounter As Integer
         Dim oDR As DataRow
         Dim oDT As DataTable
-        Dim oDV As DataView
         Dim sURL As String
         Dim oWC As System.Net.WebClient
-        Dim objReturn As Object
         Dim htAirports As Hashtable
         sURL = "http://adv.softvoyage.com/vco/getadv.phtml?code_ag=AGENCY_CODE&alias=AGENCY_ALIAS&id="
         oWC = New System.Net.WebClient
-        htAirports = New Hashtable
         oDT = New DataTable
         oDT.Columns.Add(New DataColumn("Desc", Type.GetType("System.String")))
         oDT.Columns.Add(New DataColumn("URL", Type.GetType("System.String")))
@@ -285,9 +282,7 @@ Public Class _Default
             End If
             oDT.Rows.Add(oDR)
         Next
-        oDV = New DataView(oDT)
-        objReturn = oDV
-        Return objReturn
+        Return New DataView(oDT)
 
     End Function
 
