@@ -103,18 +103,18 @@ Public Class _Default
         Dim bTakeFirst As Boolean
         Dim sStarDescription As String
 
-        '1. load the XML file
+        'load the XML file
         htAirports = LoadAirportsXML()
-        '    2. loop through each ads
+        'loop through each ads
         For Each strAdId As String In strAdlist.Split(",")
-            '      a. generate link for current ad and load into xml object
+            'generate link for current ad and load into xml object
             Dim xmlDOM As New XmlDocument()
             xmlDOM.XmlResolver = Nothing
             xmlDOM.LoadXml(oWC.DownloadString(sURL & strAdId))
             Dim xmlDOMnodes As XmlNodeList = xmlDOM.DocumentElement.ChildNodes
 
-            '      b. set variable to parent node default value, in this case a string, for that level. e.g.:
-            '         strAirline = "" & oxmlNode..InnerText(i.e.AirlineName)
+            'set variable to parent node default value, in this case a string, for that level. e.g.:
+            '    strAirline = "" & oxmlNode..InnerText(i.e.AirlineName)
 
             sPackageCode = ""
 
@@ -167,39 +167,38 @@ Public Class _Default
             '<package><STAR>
             sSTAR = ""
 
-            '4. Airline name (check branch xml node value)
+            'Airline name (check branch xml node value)
             sAirlineName = ""
 
-            '5. Departure flight number (check branch xml node value)
+            'Departure flight number (check branch xml node value)
             sFlightNo = ""
 
-            '6. IATA airport code (check branch xml node value)
-            '    (IATA codes for airports, if we have it use the airport name.  if we don't, use the IATA code from the XML)
+            'IATA airport code (check branch xml node value)
+            '(IATA codes for airports, if we have it use the airport name.  if we don't, use the IATA code from the XML)
             sAirportDep = ""
 
 
-            '7. Departure date (check branch xml node value)
+            'Departure date (check branch xml node value)
             sDateDep = ""
 
-            '8. Departure time (check branch xml node value)
+            'Departure time (check branch xml node value)
             sTimeDep = ""
 
-            '9. IATA airport code (check branch xml node value)
-            '    (IATA codes for airports, if we have it use the airport name.  if we don't, use the IATA code from the XML)
+            'IATA airport code (check branch xml node value)
+            '(IATA codes for airports, if we have it use the airport name.  if we don't, use the IATA code from the XML)
             sAirportArr = ""
 
-            '10. Departure date - arrival  date (check branch xml node value) (may be different)
+            'Departure date - arrival  date (check branch xml node value) (may be different)
             sDateArr = ""
 
-            '11.Departure time - arrival time (check branch xml node value) (may be different)
+            'Departure time - arrival time (check branch xml node value) (may be different)
             sTimeArr = ""
 
-            '      c. load the identifier value (i.e. xmlFile.Name.ToString) and store in ad ID (to be used for link
-            '         to ads details page).  Note: this value is the same for the ad id as it is for the entire spec
+            'load the identifier value (i.e. xmlFile.Name.ToString) and store in ad ID (to be used for link
+            'to ads details page).  Note: this value is the same for the ad id as it is for the entire spec
 
             sPackageCode = strAdId
 
-            '      d. start for loop
             For Each oxmlNode As XmlNode In xmlDOMnodes
                 Select Case oxmlNode.Name
                     Case "CURRENCY" : sCurrency = oxmlNode.InnerText
@@ -258,9 +257,7 @@ Public Class _Default
                         Next
                 End Select
             Next
-            '        i. End for loop
             oDR = oDT.NewRow
-            '    3. return database of ads
             If Trim(sSTAR) = "" Then
                 oDR(0) = sAirportDep & " to " & sAirportArr
             Else
